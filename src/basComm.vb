@@ -20,8 +20,8 @@ Module basComm
     ''' Module field initializers run on first use of any member of basComm. An exception from these
     ''' path calls makes that access fail, and every later one too.
     ''' </summary>
-    Public pPath2NasubyAppSettingDataRoute As String = basFile.pGetPath2NasubyAppSettingExeRoute()
-    Public pPath2NasubyComm As String = pGetPath2Nasuby() & "\aldafenComm"
+    Public pPath2GalratecAppSettingDataRoute As String = basFile.pGetPath2GalratecAppSettingExeRoute()
+    Public pPath2NasubyComm As String = pGetPath2Galratec() & "\aldafenComm"
     ''' <summary>
     ''' These names are passed to Encoding.GetEncoding.
     ''' </summary>
