@@ -243,6 +243,8 @@ Module basFile
             Else
                 strPath = "\\" & strPath
             End If
+        ElseIf InStr(LCase(strPath), "file:/") = 1 Then
+            strPath = Mid(strPath, 6)
         End If
         Return strPath
     End Function
