@@ -239,9 +239,9 @@ Public Class frmTASK
             e.DrawBackground()
 
 
-            ' The match runs on the whole row text, so a name or content containing 無効 also gets
-            ' the grey style. Selected rows always keep the default colours.
-            If strListBoxText.IndexOf(mMSG_無効) = -1 Or (e.State And DrawItemState.Selected) <> 0 Then
+            ' Only the row's 有効/無効 field decides the grey style. Selected rows always keep the
+            ' default colours.
+            If Split(strListBoxText, vbTab)(4) <> mMSG_無効 Or (e.State And DrawItemState.Selected) <> 0 Then
             Else    '選択されていないこと
                 myBrush = Brushes.Red
                 e.Graphics.FillRectangle(Brushes.LightGray, _
@@ -670,14 +670,14 @@ EndSub:
         Me.cmbDD.Items.Clear()
         Me.cmbClassification.Items.Clear()
 
-        ' Months run 01–12 and days 01–29, each followed by "99". The two-digit text matches what
+        ' Months run 01–12 and days 01–31, each followed by "99". The two-digit text matches what
         ' lstTask_SelectedIndexChanged writes back.
         For int = 1 To 12
             Me.cmbMM.Items.Add(int.ToString("00"))
         Next
         Me.cmbMM.Items.Add("99")
 
-        For int = 1 To 29
+        For int = 1 To 31
             Me.cmbDD.Items.Add(int.ToString("00"))
         Next
         Me.cmbDD.Items.Add("99")
