@@ -2,15 +2,14 @@ Public Class StartTest
 
     <Fact>
     Public Sub Start_MainWindow_ButtonOpensTaskWindow()
+        pFreshStart()
         pRunProgram(
             Function()
-                Dim frmMain = pFindForm(Of valsaLio.frmCalendarMin)()
-                If frmMain Is Nothing Then Return False
-                Assert.Same(frmMain, Application.OpenForms(0))
-                pClickLater(frmMain.cmdTask)
-                Return True
+                If pFindForm(Of valsaLio.frmCalendarMin)() Is Nothing Then Return False
+                Assert.IsType(Of valsaLio.frmCalendarMin)(Application.OpenForms(0))
+                Return pOpenTaskWindow()
             End Function,
-            Function() pFindForm(Of valsaLio.frmTASK)() IsNot Nothing)
+            Function() pTaskWindow() IsNot Nothing)
     End Sub
 
 End Class
