@@ -22,7 +22,10 @@ Partial Class frmCalendarMin
     'コード エディタを使って変更しないでください。
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
         Me.cmdTask = New System.Windows.Forms.Button()
+        Me.lstToday = New System.Windows.Forms.ListBox()
+        Me.objTimer = New System.Windows.Forms.Timer(Me.components)
         Me.SuspendLayout()
         '
         'cmdTask
@@ -35,10 +38,25 @@ Partial Class frmCalendarMin
         Me.cmdTask.Text = "タスク登録"
         Me.cmdTask.UseVisualStyleBackColor = False
         '
+        'lstToday
+        '
+        Me.lstToday.FormattingEnabled = True
+        Me.lstToday.Location = New System.Drawing.Point(5, 40)
+        Me.lstToday.Name = "lstToday"
+        Me.lstToday.Size = New System.Drawing.Size(350, 121)
+        Me.lstToday.TabIndex = 1
+        Me.lstToday.TabStop = False
+        '
+        'objTimer
+        '
+        Me.objTimer.Enabled = True
+        Me.objTimer.Interval = 1000
+        '
         'frmCalendarMin
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
-        Me.ClientSize = New System.Drawing.Size(300, 40)
+        Me.ClientSize = New System.Drawing.Size(360, 166)
+        Me.Controls.Add(Me.lstToday)
         Me.Controls.Add(Me.cmdTask)
         Me.Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
@@ -49,4 +67,6 @@ Partial Class frmCalendarMin
 
     End Sub
     Friend WithEvents cmdTask As System.Windows.Forms.Button
+    Friend WithEvents lstToday As System.Windows.Forms.ListBox
+    Friend WithEvents objTimer As System.Windows.Forms.Timer
 End Class

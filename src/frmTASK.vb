@@ -54,6 +54,18 @@ Public Class frmTASK
             Me.objTime.Value = CDate(pHHMM)
         End If
 
+        ' The running mail settings, in the fields that cmdSaveMail_Click saves.
+        With basCalendar.pinfMail
+            Me.chkMail.Checked = .bolMailSend
+            Me.lblMailOK.Visible = .bolChkSendMailOk
+            Me.TxtSMTPAddr.Text = .strSMTPAddr
+            Me.TxtSMTPUser.Text = .strSMTPUser
+            Me.TxtSMTPPass.Text = .strSMTPPass
+            Me.chkSMTPSSL.Checked = .bolChkSMTPSSL
+            Me.TxtSMTPPort.Text = If(.intSMTPPort = 0, "", CStr(.intSMTPPort))
+            Me.TxtSendMailAddr.Text = .strSendMailAddr
+            Me.TxtFromMailAddr.Text = .strFromMailAddr
+        End With
         Me.panMail.Enabled = Me.chkMail.Checked
     End Sub
     Private Sub frmTASK_Shown(sender As Object, e As EventArgs) Handles Me.Shown
@@ -134,6 +146,7 @@ Public Class frmTASK
     End Sub
     Private Sub cmdSaveMail_Click(sender As Object, e As EventArgs) Handles cmdSaveMail.Click
         Dim udt保存 As New pinfMailSetting
+        Dim strMessage As String = ""
         With udt保存
             .bolMailSend = True
             .bolChkSendMailOk = lblMailOK.Visible
@@ -145,6 +158,11 @@ Public Class frmTASK
             .strSendMailAddr = TxtSendMailAddr.Text.Trim
             .strFromMailAddr = TxtFromMailAddr.Text.Trim
         End With
+        pRetVal = pGetSaveSystemInfo(eGetSave.eSave, udt保存, strMessage)
+        If pRetVal = eRetCode.failed Then
+            MessageBox.Show(Me, strMessage, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+        End If
+        basCalendar.pinfMail = udt保存
     End Sub
     Private Sub cmdAddNew_Click(sender As Object, e As EventArgs) Handles cmdAddNew.Click
         If mbolEvents Then Exit Sub

@@ -39,6 +39,21 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        ''' <summary>
+        ''' 通知時間 (basCalendar.pHHMM), kept across restarts.
+        ''' </summary>
+        <Global.System.Configuration.UserScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("")> _
+        Public Property HHMM() As String
+            Get
+                Return CType(Me("HHMM"), String)
+            End Get
+            Set(value As String)
+                Me("HHMM") = value
+            End Set
+        End Property
     End Class
 End Namespace
 
