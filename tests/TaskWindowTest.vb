@@ -95,35 +95,22 @@ Public Class TaskWindowTest
     <Fact>
     Public Sub Delete_AsksYesNo_YesDeletes_NoKeeps()
         pFreshStart({1, 1, "作業", "A", "a", 0}, {2, 2, "作業", "B", "b", 0})
-        Dim strMessage As String = ""
+        Dim messages As New List(Of String)
         Dim objDelete As Func(Of Boolean) =
             Function()
                 mfrm.lstTask.SelectedIndex = 0
                 pLater(mfrm, AddressOf mfrm.objMenuDel1.PerformClick)
                 Return True
             End Function
-        pRunProgram(AddressOf pOpenTaskWindow, AddressOf Ready, objDelete,
-            Function()
-                Dim frmMsg = pMessageBox()
-                If frmMsg Is Nothing Then Return False
-                strMessage = pMessageText(frmMsg)
-                pAnswer(frmMsg, "No")
-                Return True
-            End Function,
+        pRunProgram(AddressOf pOpenTaskWindow, AddressOf Ready, objDelete, pAnswer("No", messages),
             Function()
                 If pMessageBox() IsNot Nothing Then Return False
                 Assert.Equal(2, pQuery("SELECT 連番 FROM M_TASK").Count)
                 Return True
             End Function,
-            AddressOf Ready, objDelete,
-            Function()
-                Dim frmMsg = pMessageBox()
-                If frmMsg Is Nothing Then Return False
-                pAnswer(frmMsg, "Yes")
-                Return True
-            End Function,
+            AddressOf Ready, objDelete, pAnswer("Yes", messages),
             Function() pMessageBox() Is Nothing AndAlso Ready())
-        Assert.StartsWith("タスクを削除します.", strMessage)
+        Assert.StartsWith("タスクを削除します.", messages(0))
         Assert.Equal({"2"}, pQuery("SELECT 連番 FROM M_TASK"))
         Assert.Equal(1, mfrm.lstTask.Items.Count)
     End Sub
@@ -132,14 +119,7 @@ Public Class TaskWindowTest
     Public Sub Save_WithEmptyItem_ShowsFirstMissing_WritesNothing()
         pFreshStart()
         Dim messages As New List(Of String)
-        Dim objAnswer As Func(Of Boolean) =
-            Function()
-                Dim frmMsg = pMessageBox()
-                If frmMsg Is Nothing Then Return False
-                messages.Add(pMessageText(frmMsg))
-                pAnswer(frmMsg, "OK")
-                Return True
-            End Function
+        Dim objAnswer As Func(Of Boolean) = pAnswer("OK", messages)
         pRunProgram(AddressOf pOpenTaskWindow, AddressOf Ready,
             Function()
                 mfrm.cmbClassification.SelectedIndex = -1
@@ -168,18 +148,10 @@ Public Class TaskWindowTest
     Public Sub NoDatabase_ShowsMessage_HidesAddAndSave()
         pFreshStart()
         IO.File.Delete(pProgramDatabase())
-        Dim strMessage As String = ""
-        pRunProgram(AddressOf pOpenTaskWindow,
-            Function()
-                Dim frmMsg = pMessageBox()
-                If frmMsg Is Nothing Then Return False
-                strMessage = pMessageText(frmMsg)
-                pAnswer(frmMsg, "OK")
-                Return True
-            End Function,
-            AddressOf Ready)
-        Assert.StartsWith("指定のファイルが存在していません.", strMessage)
-        Assert.EndsWith("タスク登録はできません.", strMessage)
+        Dim messages As New List(Of String)
+        pRunProgram(AddressOf pOpenTaskWindow, pAnswer("OK", messages), AddressOf Ready)
+        Assert.StartsWith("指定のファイルが存在していません.", messages(0))
+        Assert.EndsWith("タスク登録はできません.", messages(0))
         Assert.False(mfrm.cmdAddNew.Visible Or mfrm.cmdSave.Visible)
     End Sub
 

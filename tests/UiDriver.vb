@@ -2,13 +2,15 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Starts the program as its users do (My.MyApplication.Run) and drives its windows from a
+''' Starts the program as its users do (My.MyApplication.Main) and drives its windows from a
 ''' Windows Forms timer: each step is tried every 100 ms until it returns True. A step that opens
-''' a modal window does it through pLater, so that the timer goes on inside that window.
+''' a modal window does it through pLater, so that the timer goes on inside that window. Every
+''' start runs on one thread, as in one process: My.Application is kept per thread.
 ''' </summary>
 Friend Module UiDriver
 
     Private mbolPrepared As Boolean = False
+    Private ReadOnly mProgramThread As New Concurrent.BlockingCollection(Of Action)
     Private mstrHome As String = IO.Path.Combine(IO.Path.GetTempPath(), "valsaLio.Tests." & Process.GetCurrentProcess().Id)
 
     ''' <summary>
@@ -24,15 +26,26 @@ Friend Module UiDriver
         mbolPrepared = True
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", IO.Path.Combine(mstrHome, "config"))
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", IO.Path.Combine(mstrHome, "data"))
+        Dim objThread As New Threading.Thread(Sub()
+                                                  For Each objAction In mProgramThread.GetConsumingEnumerable()
+                                                      objAction()
+                                                  Next
+                                              End Sub) With {.IsBackground = True}
+        objThread.SetApartmentState(Threading.ApartmentState.STA)
+        objThread.Start()
     End Sub
 
     ''' <summary>
     ''' No settings and no Setting folder; the shipped database lies beside the program, as after
-    ''' an install, with the given rows (月, 日, 分類, タスク名, 内容, 無効フラグ).
+    ''' an install, with the given rows (月, 日, 分類, タスク名, 内容, 無効フラグ). The program's
+    ''' running settings are those of a new process.
     ''' </summary>
     Public Sub pFreshStart(ParamArray rows()() As Object)
         pPrepare()
         If IO.Directory.Exists(mstrHome) Then IO.Directory.Delete(mstrHome, True)
+        pOnProgramThread(Sub() valsaLio.My.MySettings.Default.Reload())
+        valsaLio.basCalendar.pHHMM = ""
+        valsaLio.basCalendar.pinfMail = Nothing
         Dim strSetting As String = IO.Path.Combine(pProgramFolder, "Setting")
         If IO.Directory.Exists(strSetting) Then IO.Directory.Delete(strSetting, True)
         IO.File.Copy(IO.Path.Combine(pProgramFolder, "shipped", "dbCalenderInfo.mdb"), pProgramDatabase(), True)
@@ -78,34 +91,56 @@ Friend Module UiDriver
         Return rows
     End Function
 
-    Public Sub pRunProgram(ParamArray steps() As Func(Of Boolean))
+    ''' <summary>
+    ''' Runs the action on the program's thread. My.Settings is used there only, since it saves
+    ''' itself on the Shutdown of the My.Application of the thread that first uses it.
+    ''' </summary>
+    Public Sub pOnProgramThread(ByVal objAction As Action)
         pPrepare()
-        Dim intStep As Integer = 0
-        Dim bolBusy As Boolean = False
         Dim objError As Exception = Nothing
-        Dim datLimit As Date = Now.AddSeconds(60)
-        Dim objTimer As New Timer With {.Interval = 100}
-        AddHandler objTimer.Tick,
+        Dim objDone As New Threading.ManualResetEventSlim
+        mProgramThread.Add(
             Sub()
-                If bolBusy Then Exit Sub
-                bolBusy = True
                 Try
-                    If intStep < steps.Length Then
-                        If steps(intStep)() Then intStep += 1
-                    Else
-                        pCloseLast()
-                    End If
-                    If Now > datLimit Then Throw New TimeoutException("step " & intStep & " did not finish.")
+                    objAction()
                 Catch ex As Exception
                     objError = ex
-                    intStep = steps.Length
                 End Try
-                bolBusy = False
-            End Sub
-        objTimer.Start()
-        Dim app As New valsaLio.My.MyApplication
-        app.Run(New String() {})
-        objTimer.Dispose()
+                objDone.Set()
+            End Sub)
+        objDone.Wait()
+        If objError IsNot Nothing Then Throw New Exception(objError.Message, objError)
+    End Sub
+
+    Public Sub pRunProgram(ParamArray steps() As Func(Of Boolean))
+        Dim objError As Exception = Nothing
+        pOnProgramThread(
+            Sub()
+                Dim intStep As Integer = 0
+                Dim bolBusy As Boolean = False
+                Dim datLimit As Date = Now.AddSeconds(60)
+                Dim objTimer As New Timer With {.Interval = 100}
+                AddHandler objTimer.Tick,
+                    Sub()
+                        If bolBusy Then Exit Sub
+                        bolBusy = True
+                        Try
+                            If intStep < steps.Length Then
+                                If steps(intStep)() Then intStep += 1
+                            Else
+                                pCloseLast()
+                            End If
+                            If Now > datLimit Then Throw New TimeoutException("step " & intStep & " did not finish.")
+                        Catch ex As Exception
+                            objError = ex
+                            intStep = steps.Length
+                        End Try
+                        bolBusy = False
+                    End Sub
+                objTimer.Start()
+                valsaLio.My.MyApplication.Main(New String() {})
+                objTimer.Dispose()
+            End Sub)
         If objError IsNot Nothing Then Throw New Exception(objError.Message, objError)
     End Sub
 
@@ -151,13 +186,18 @@ Friend Module UiDriver
         Return Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.GetType.Name = "MessageBoxForm" AndAlso f.Visible)
     End Function
 
-    Public Function pMessageText(ByVal frm As Form) As String
-        Return CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm))
+    ''' <summary>
+    ''' Step: once a message box is shown, keeps its text and clicks its button.
+    ''' </summary>
+    Public Function pAnswer(ByVal strButton As String, ByVal messages As List(Of String)) As Func(Of Boolean)
+        Return Function()
+                   Dim frm = pMessageBox()
+                   If frm Is Nothing Then Return False
+                   messages.Add(CStr(frm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(frm)))
+                   frm.Controls.OfType(Of Button).First(Function(b) b.Text = strButton).PerformClick()
+                   Return True
+               End Function
     End Function
-
-    Public Sub pAnswer(ByVal frm As Form, ByVal strButton As String)
-        frm.Controls.OfType(Of Button).First(Function(b) b.Text = strButton).PerformClick()
-    End Sub
 
     Public Function pItems(ByVal objList As ListBox) As List(Of String)
         Return objList.Items.Cast(Of String).ToList
