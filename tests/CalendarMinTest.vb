@@ -120,6 +120,19 @@ Public Class CalendarMinTest
     End Sub
 
     <Fact>
+    Public Sub Notification_SendFails_ShowsMessage()
+        Dim intPort As Integer
+        Using objSmtp As New SmtpListener
+            intPort = objSmtp.pPort
+        End Using
+        pFreshStart({99, 99, "確認", "Report", "daily", 0})
+        SetNotification(intPort, True)
+        Dim messages As New List(Of String)
+        pRunProgram(pAnswer("OK", messages))
+        Assert.StartsWith("メール送信に失敗しました.", messages(0))
+    End Sub
+
+    <Fact>
     Public Sub NotificationTime_KeptAcrossRestart()
         pFreshStart()
         pRunProgram(AddressOf pOpenTaskWindow, AddressOf Ready,
