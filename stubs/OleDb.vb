@@ -47,6 +47,7 @@ Namespace Global.System.Data.OleDb
         Public Property Connection As OleDbConnection
         Public Property CommandText As String = ""
         Public ReadOnly Property Parameters As New OleDbParameterCollection
+        Private mCommand As SqliteCommand
         Private mReader As OleDbDataReader
 
         Private Function NewCommand() As SqliteCommand
@@ -58,7 +59,8 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Public Function ExecuteReader() As OleDbDataReader
-            mReader = New OleDbDataReader(NewCommand().ExecuteReader())
+            mCommand = NewCommand()
+            mReader = New OleDbDataReader(mCommand.ExecuteReader())
             Return mReader
         End Function
 
@@ -70,6 +72,7 @@ Namespace Global.System.Data.OleDb
 
         Public Sub Dispose() Implements IDisposable.Dispose
             If mReader IsNot Nothing Then mReader.mReader.Close()
+            If mCommand IsNot Nothing Then mCommand.Dispose()
         End Sub
 
     End Class
