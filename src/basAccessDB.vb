@@ -233,7 +233,7 @@ Module basAccessDB
                 strOut = Replace(strIn, "'", StrConv("'", vbWide))
             End If
             If strIn.IndexOf(""""c) > -1 Then
-                strOut = Replace(strIn, Chr(34), StrConv(Chr(34), vbWide))
+                strOut = Replace(strOut, Chr(34), StrConv(Chr(34), vbWide))
             End If
 
         Catch ex As Exception

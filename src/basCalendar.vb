@@ -273,6 +273,8 @@ Module basCalendar
                 rMsg = ex2.Message
             Catch ex As Exception
                 rMsg = ex.Message
+            Finally
+                objFStream.Dispose()
             End Try
         End If
 
@@ -320,6 +322,7 @@ Module basCalendar
 
             lngRet = eRetCode.failed
         End Try
+        objM.Dispose()
         objM = Nothing
         Return lngRet
     End Function

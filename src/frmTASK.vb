@@ -298,6 +298,7 @@ Public Class frmTASK
                 If pRetVal = eRetCode.failed Then
                 Else
                     Call pShowMessageLabel(Me, lblMessage, True, "読込中です...", 3)
+                    SetControlDefault()
                     Call MDBGetTaskList()   'データ表示
                 End If
             End If
@@ -545,6 +546,7 @@ EndSub:
             strMessage = strMessage & vbNewLine & "のエラーがありました."
             MessageBox.Show(Me, strMessage, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
+            If objOLEDbReader IsNot Nothing Then objOLEDbReader.Close()
             objOLEDbComm.Dispose()
         End Try
         mbolReadData = False
@@ -680,6 +682,9 @@ EndSub:
         Me.chkInvalid.Checked = False
         ' chkInvalid stays hidden until a list row is loaded, and it is only shown in update mode.
         Me.chkInvalid.Visible = False
+        ' Back to add mode, so the next save inserts instead of updating the row loaded before.
+        Me.lblAddNew.Visible = True
+        Me.lblUpDate.Visible = Not Me.lblAddNew.Visible
     End Sub
     Private Sub SetComboBox()
         Dim int As Integer = 0

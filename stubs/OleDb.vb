@@ -101,6 +101,10 @@ Namespace Global.System.Data.OleDb
             Return mReader.Read()
         End Function
 
+        Public Sub Close()
+            mReader.Close()
+        End Sub
+
     End Class
 
 End Namespace

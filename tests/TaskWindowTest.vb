@@ -61,6 +61,31 @@ Public Class TaskWindowTest
     End Sub
 
     <Fact>
+    Public Sub AfterUpdateOrDelete_NextSaveAddsNewTask()
+        pFreshStart({5, 10, "作業", "点検", "前", 0}, {6, 1, "確認", "他", "x", 0})
+        Dim messages As New List(Of String)
+        pRunProgram(AddressOf pOpenTaskWindow, AddressOf Ready,
+            Function()
+                mfrm.lstTask.SelectedIndex = 0
+                mfrm.cmdSave.PerformClick()
+                mfrm.txtTaskName.Text = "新規"
+                mfrm.txtComment.Text = "追加"
+                mfrm.cmdSave.PerformClick()
+                mfrm.lstTask.SelectedIndex = 2
+                pLater(mfrm, AddressOf mfrm.objMenuDel1.PerformClick)
+                Return True
+            End Function, pAnswer("Yes", messages),
+            Function()
+                If pMessageBox() IsNot Nothing OrElse Not Ready() Then Return False
+                mfrm.txtTaskName.Text = "再登録"
+                mfrm.txtComment.Text = "削除後"
+                mfrm.cmdSave.PerformClick()
+                Return True
+            End Function)
+        Assert.Equal({"1|点検|前", "3|新規|追加", "4|再登録|削除後"}, pQuery("SELECT 連番, タスク名, 内容 FROM M_TASK ORDER BY 連番"))
+    End Sub
+
+    <Fact>
     Public Sub ShowInvalid_Refresh_ListsGreyRows_AndIsRemembered()
         pFreshStart({1, 1, "作業", "無効データの削除", "ログ", 0}, {1, 2, "確認", "停止中", "x", 1})
         Dim colors As New List(Of Color)
