@@ -408,11 +408,10 @@ Module basComm
         Dim sb As New System.Text.StringBuilder()
         sb.Append(Trim(strIn))
         ' The length is measured on the untrimmed input in Encoding.Default bytes, and the loop
-        ' runs intCalc + 1 times. "ab" with intLen 5 gives intCalc 3 and four spaces, 6 bytes in
-        ' all.
+        ' runs intCalc times. "ab" with intLen 5 gives intCalc 3 and three spaces, 5 bytes in all.
         intCalc = intLen - pLenByte(strIn)
         If intCalc > 0 Then
-            For intLoop = 0 To intCalc
+            For intLoop = 1 To intCalc
                 sb.Append(" ")
             Next intLoop
         End If
@@ -712,7 +711,7 @@ Module basComm
             If strAry.Length = 0 Then
 
             Else
-                If strAry.Length >= 2 Then
+                If strAry.Length >= 3 Then
                     strAppNow = strAry(0) & "." & strAry(1) & "." & strAry(2)
                 End If
             End If
@@ -804,7 +803,7 @@ Module basComm
                     pReplaceMoji2Moji = pReplaceMoji2Moji & Mid(inMoji, intLastPos, intCurrentPos - intLastPos) & afterMoji
 
                     '-- ルーチン繰り返しの判断をする.
-                    If InStr(intCurrentPos + intBeforeLen + 1, inMoji, beforeMoji) = 0 Then
+                    If InStr(intCurrentPos + intBeforeLen, inMoji, beforeMoji) = 0 Then
 
                         '-- 完全一致で Nullでなくなるのを防ぐ
                         If intMojiLen < intLastPos + intBeforeLen Then
@@ -1180,6 +1179,8 @@ Module basComm
             If ex.InnerException IsNot Nothing Then
                 infM.ErrMsg = infM.ErrMsg & vbCrLf & ex.InnerException.Message
             End If
+        Finally
+            msm.Dispose()
         End Try
 
     End Function
@@ -1538,7 +1539,7 @@ out:
     End Function
 
     '-- 文字列を日付に変換します.
-    Public Function pIn2Date(ByVal varIn As Object, Optional ByVal strFormat As String = "yyyy/mm/dd") As String
+    Public Function pIn2Date(ByVal varIn As Object, Optional ByVal strFormat As String = "yyyy/MM/dd") As String
 
         '-- IsNull処理
         If IsNull(varIn) Then '-- 変換できなければ ""を返す.
@@ -1603,10 +1604,9 @@ out:
     Public Function pChkString2NumFromTo(ByVal strIn As String, intFrom As Integer, intTo As Integer) As eRetCode
 
         pChkString2NumFromTo = eRetCode.ok
-        ' CInt rounds half to even before the range check. "23.4" becomes 23 and passes pChkHour;
-        ' "23.5" becomes 24 and fails. Numbers outside the Integer range throw OverflowException
-        ' here.
-        Dim intWork As Integer = CInt(pIn2Number(strIn))
+        ' Rounded half to even before the range check. "23.4" becomes 23 and passes pChkHour;
+        ' "23.5" becomes 24 and fails. Numbers outside the Integer range fail the range check.
+        Dim intWork As Double = Math.Round(pIn2Number(strIn))
 
         ' Unparseable text has already become 0 above, so this check is what rejects it. An empty
         ' string fails here too.
@@ -1780,6 +1780,7 @@ out:
             dc.NextValue()
             'このPCの起動時間を取得する
             Dim ts As TimeSpan = TimeSpan.FromSeconds(CDbl((dc.NextValue().ToString())))
+            dc.Dispose()
             '起動時間をreportに代入
             Dim title As String = Format(ts.Days, "00") & "-" & Format(ts.Hours, "00") & ":" & Format(ts.Minutes, "00")
             ' Days, hours and minutes, two digits each: 93784 seconds gives "01-02:03". Failures
@@ -1805,13 +1806,14 @@ out:
             dc.NextValue()
             'システムの起動時間を取得する
             Dim ts As TimeSpan = TimeSpan.FromSeconds(CDbl((dc.NextValue().ToString())))
+            dc.Dispose()
 
             intDay = ts.Days
             intHour = ts.Hours
-            ' Only the hours and minutes within the current day are counted, and more than one
-            ' full day returns 1440. 1 day 2 h 3 min gives 123; 2 days gives 1440.
+            ' The hours and minutes are counted, and one full day or more returns 1440. 2 h 3 min
+            ' gives 123; 1 day 2 h gives 1440.
             intTotalMin = ts.Minutes + intHour * 60
-            If intDay > 1 Then
+            If intDay >= 1 Then
                 intTotalMin = 1440
             End If
 
@@ -2585,9 +2587,9 @@ out:
         '.NET Frameworkの内部コードであるUnicode(UTF-16)から
         '変換する
         Dim bytes As Byte() = Nothing
-        ' The analysis runs on the UTF-16LE bytes of the .NET string, not on bytes read from a
-        ' file.
-        bytes = System.Text.Encoding.Unicode.GetBytes(strCheck)
+        ' Each character is taken as one byte (ISO-8859-1), so the string holds the bytes as read
+        ' from a file, and a 0x00 byte shows UTF-16.
+        bytes = System.Text.Encoding.GetEncoding(28591).GetBytes(strCheck)
 
         Dim len As Integer = bytes.Length
 
@@ -2602,9 +2604,8 @@ out:
         Dim i As Integer
         Dim bin As Boolean
 
-        ' The bytes come from Encoding.Unicode, so every character below U+0100 adds a 0x00 high
-        ' byte. As soon as a 0x00 byte is followed by a byte at or below 0x7F, UTF-16 is returned.
-        ' Two ASCII characters in a row, as in "AB", are enough for this.
+        ' UTF-16 text read byte by byte has a 0x00 high byte beside each character below U+0100.
+        ' As soon as a 0x00 byte is followed by a byte at or below 0x7F, UTF-16 is returned.
         For i = 0 To len - 1
             c = bytes(i)
             If (c >= &H0 AndAlso c <= &H6) OrElse c = &H7F OrElse c = &HFF Then
@@ -2626,8 +2627,7 @@ out:
             End If
         Next
 
-        ' A control-range byte with no qualifying byte after it ends the check with Nothing. A
-        ' one-character string such as "A" ends here.
+        ' A control-range byte with no qualifying byte after it ends the check with Nothing.
         If ret Then
             Return Nothing
 
@@ -2782,7 +2782,8 @@ out:
 
         'ex)http://www.google.co.jp/search?q=hoge&amp;num=30&amp;lr=lang_ja
         'ドメイン部分を得る
-        strDomain = Strings.Mid(strURL, 1, InStr(InStr(strURL, "//") + 2, strURL, "/") - 1)
+        ' The "/" added at the end stands in for a missing one after the host: "http://host" is all domain.
+        strDomain = Strings.Mid(strURL, 1, InStr(InStr(strURL, "//") + 2, strURL & "/", "/") - 1)
 
         Dim intCountstr As Integer = 0
         Dim intStart As Integer = 0
@@ -3016,9 +3017,9 @@ out:
         Dim tp As New TimeSpan()
         tp = objSW.Elapsed
         Try
-            ' Milliseconds / 10 is a Double that "00" rounds: 456 ms shows as 46, and 995 ms or
-            ' more shows as 100. Days are not shown, only hours 0-23.
-            Dim str As String = String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tp.Hours, tp.Minutes, tp.Seconds, tp.Milliseconds / 10)
+            ' Milliseconds \ 10 drops the last digit: 456 ms shows as 45, and 999 ms as 99. Days are
+            ' not shown, only hours 0-23.
+            Dim str As String = String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tp.Hours, tp.Minutes, tp.Seconds, tp.Milliseconds \ 10)
             Return str
         Catch ex As Exception
             Return ""
@@ -3058,12 +3059,14 @@ out:
         Dim remoteEP As New System.Net.IPEndPoint(System.Net.IPAddress.Any, 0)
         ' Binds to any local address on a port chosen by the system.
         udp = New System.Net.Sockets.UdpClient(remoteEP)
+        ' A lost reply ends the wait after 5 seconds, and the base date is returned.
+        udp.Client.ReceiveTimeout = 5000
         Try
             Dim sendMsg As Byte() = New Byte(47) {}
             sendMsg(0) = 11
             udp.Send(sendMsg, sendMsg.GetLength(0), "time.windows.com", 123)
-            ' No receive timeout is set, so Receive waits until a reply arrives. An exception
-            ' before the additions below returns the base date unchanged.
+            ' An exception before the additions below, a timeout included, returns the base date
+            ' unchanged.
             Dim rcvMsg As Byte() = udp.Receive(remoteEP)
             ' Bytes 40 to 43 form a big-endian 32-bit count of seconds. The powers of 2 are
             ' Double, so the products do not overflow in Byte arithmetic.
@@ -3084,6 +3087,8 @@ out:
 
         Catch ex As Exception
 
+        Finally
+            udp.Close()
         End Try
 
         Return utcTime
