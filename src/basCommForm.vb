@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Module basCommForm
     Private Const mKEY_KUGI As String = ":"
-    Private Declare Function GetCursorPos Lib "user32" (ByVal lpPoint As pinfPOINTAPI) As Integer
+    Private Declare Function GetCursorPos Lib "user32" (ByRef lpPoint As pinfPOINTAPI) As Integer
     Private mlngX As Long = 0
     Private mlngY As Long = 0
     Private Structure pinfPOINTAPI
@@ -16,7 +16,13 @@ Module basCommForm
     Private mlngHandleToHookProc As Long
     Private ConstmAssembly As System.Reflection.Assembly
     Private Const WM_SETREDRAW As Integer = &HB
-    Private Declare Function SetWindowsHookEx Lib "user32.dll" Alias "SetWindowsHookExA" (ByVal idHook As Integer, ByVal lpfn As Integer, ByVal hMod As Integer, ByVal dwThreadId As Integer) As Integer
+    Private Delegate Function CBTHookProc(ByVal nCode As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
+    ''' <summary>
+    ''' Kept in a field, so the delegate handed to SetWindowsHookEx is not collected while hooked.
+    ''' </summary>
+    Private mobjCBTHookProc As CBTHookProc = AddressOf MsgboxAtXyEq00CBTHookProc
+    Private Declare Function SetWindowsHookEx Lib "user32.dll" Alias "SetWindowsHookExA" (ByVal idHook As Integer, ByVal lpfn As CBTHookProc, ByVal hMod As Integer, ByVal dwThreadId As Integer) As Integer
+    Private Declare Function GetCurrentThreadId Lib "kernel32" () As Integer
     Private Declare Function SetWindowPos Lib "user32.dll" (ByVal hWnd As Integer, ByVal hWndInsertAfter As Integer, ByVal x As Integer, ByVal y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Integer
     Private Declare Function UnhookWindowsHookEx Lib "user32.dll" (ByVal hHook As Integer) As Integer
 
@@ -52,7 +58,7 @@ End Function
 End Function
 Public Function pGetScrollBarWH() As pinfWH
     pGetScrollBarWH.h = System.Windows.Forms.SystemInformation.HorizontalScrollBarHeight
-    pGetScrollBarWH.w = System.Windows.Forms.SystemInformation.HorizontalScrollBarThumbWidth
+    pGetScrollBarWH.w = System.Windows.Forms.SystemInformation.VerticalScrollBarWidth
 End Function
 #End Region
 
@@ -113,7 +119,7 @@ End Function
                 strCheck = strCurr
             End If
             For i = 0 To objCmb.Items.Count - 1
-                If strCheck = UCase(objCmb.Items(i)) Then
+                If strCheck = If(bolUpper, UCase(objCmb.Items(i)), pIn2String(objCmb.Items(i), False, "", False)) Then
                     bolFind = True
                     Exit For
                 End If
@@ -491,14 +497,14 @@ End Function
                                 For Each objKP2 In objKP.Controls
                                     If objKP2.GetType.Name.ToLower = "button" Then
                                         If bolTagCheck And pIn2String(objKP2.Tag, False, "", False) <> "" Then
-                                            GoTo pnl
+                                            Continue For
                                         Else
                                             objKP2.Enabled = bolOn
                                         End If
                                     End If
                                     If objKP2.GetType.Name.ToLower = "checkbox" Then
                                         If bolTagCheck And pIn2String(objKP2.Tag, False, "", False) <> "" Then
-                                            GoTo pnl
+                                            Continue For
                                         Else
                                             objKP2.Enabled = bolOn
                                         End If
@@ -706,6 +712,8 @@ pnl:
                         strW = ex.Message
                     Catch ex As Exception
                         strW = ex.Message
+                    Finally
+                        objW.Dispose()
                     End Try
                 End If
                 pGetSaveFormSetting = eRetCode.ok
@@ -739,6 +747,9 @@ pnl:
                     Loop Until strWk Is Nothing
                     objR.Close()
                 Catch ex As Exception
+                    Return eRetCode.failed
+                Finally
+                    objR.Dispose()
                 End Try
             End If
             If objListBox.Items.Count > 0 Then objListBox.SelectedIndex = 0
@@ -749,8 +760,7 @@ pnl:
                     System.IO.File.Delete(strFile)
                 Catch ex As Exception
                 End Try
-                ' failed is returned only when the old file cannot be removed. Errors while
-                ' writing are swallowed, and ok is still returned.
+                ' failed is returned when the old file cannot be removed, or when writing fails.
                 If System.IO.File.Exists(strFile) Then
                     pGetSaveLstBox2File = eRetCode.failed
                     Exit Function
@@ -763,6 +773,9 @@ pnl:
                 Next
                 objW.Close()
             Catch ex As Exception
+                Return eRetCode.failed
+            Finally
+                objW.Dispose()
             End Try
         End If
         pGetSaveLstBox2File = eRetCode.ok
@@ -879,12 +892,12 @@ pnl:
         Dim lngMsgBoxXPosition As Long = 0
         Dim lngMsgBoxYPosition As Long = 0
         lngRtn = GetCursorPos(objP)
-        ' The cursor position is scaled by 15, the twips per pixel at 96 DPI. The result is
-        ' divided by 15 again below.
+        ' The cursor position is scaled by 15, the twips per pixel at 96 DPI, and compared with the
+        ' screen size in twips. The result is divided by 15 again below.
         lngMsgBoxXPosition = objP.x * 15
         lngMsgBoxYPosition = objP.y * 15
-        If lngMsgBoxXPosition > (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width / 2) Then
-            If (lngMsgBoxXPosition + (3735 / 2)) > System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width Then
+        If lngMsgBoxXPosition > (System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width * 15 / 2) Then
+            If (lngMsgBoxXPosition + (3735 / 2)) > System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width * 15 Then
                 mlngX = lngMsgBoxXPosition - 3735
             Else
                 mlngX = lngMsgBoxXPosition - (3735 / 2)
@@ -897,8 +910,8 @@ pnl:
         If mlngX < 0 Then mlngX = 0
         '@Ｘ値が負(−)の場合 is 0
 
-        If lngMsgBoxYPosition > System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height / 2 Then
-            If (lngMsgBoxYPosition + (2751 / 2)) > System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height Then
+        If lngMsgBoxYPosition > System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height * 15 / 2 Then
+            If (lngMsgBoxYPosition + (2751 / 2)) > System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height * 15 Then
                 mlngY = lngMsgBoxYPosition - (3537 / 2)
             Else
                 mlngY = lngMsgBoxYPosition - (2751 / 2)
@@ -916,6 +929,8 @@ pnl:
         mlngY = mlngY / 15
         '@位置を確定する数字
 
+        ' WH_CBT (5) on this thread: MsgboxAtXyEq00CBTHookProc moves the box to mlngX, mlngY.
+        mlngHandleToHookProc = SetWindowsHookEx(5, mobjCBTHookProc, 0, GetCurrentThreadId())
         pMsgBoxXy = MsgBox(strMsg, intBt, strTitle)
     End Function
 
