@@ -612,7 +612,7 @@ Module basFile
 
         ' ファイル1がフォルダー
         Dim intAttr As Integer = GetAttr(filePathName)
-        IsDir1 = (intAttr = vbDirectory)
+        IsDir1 = ((intAttr And vbDirectory) = vbDirectory)
         If (IsDir1 = True) Then
             ' ファイル部取得
             FileNm = pGetFilePathName2FileName(filePathName)
@@ -829,6 +829,7 @@ ErrDsp:
             p1 = System.Diagnostics.Process.Start(p)
             ' プロセス終了まで待機する
             p1.WaitForExit()
+            p1.Dispose()
         Catch ex As Exception
             msg = "pExecuteFileBatHidden.でエラーがありました."
             msg = msg & vbCrLf & " " & ex.Message
@@ -998,7 +999,7 @@ ErrDsp:
             Else
                 cntFiles = Directory.GetFiles(strPath, "*." & strExtend, System.IO.SearchOption.TopDirectoryOnly)
             End If
-            lngRet = UBound(cntFiles)
+            lngRet = cntFiles.Length
         Catch ex As Exception
         End Try
         Return lngRet
@@ -1254,16 +1255,17 @@ ErrDsp:
                 buf(i1) = "*." + exe(i1)
             Next
         End If
+        rfileFull = New String() {}
         For i1 = 0 To UBound(buf)
             If buf(i1) = "*." Then
                 Continue For
             End If
             Try
                 If bolSubFolder = True Then
-                    ' Each pattern's result replaces rfileFull rather than adding to it.
-                    rfileFull = Directory.GetFiles(strPath, buf(i1), System.IO.SearchOption.AllDirectories)
+                    ' Each pattern's result is added to those of the patterns before it.
+                    rfileFull = rfileFull.Concat(Directory.GetFiles(strPath, buf(i1), System.IO.SearchOption.AllDirectories)).ToArray
                 Else
-                    rfileFull = Directory.GetFiles(strPath, buf(i1), System.IO.SearchOption.TopDirectoryOnly)
+                    rfileFull = rfileFull.Concat(Directory.GetFiles(strPath, buf(i1), System.IO.SearchOption.TopDirectoryOnly)).ToArray
                 End If
                 If rfileFull.Length = 0 Then
                     Continue For
@@ -1326,7 +1328,7 @@ ErrDsp:
                 Else
                     bolOK = False
                     '拡張子を取得する
-                    strExtendWork = pGetFileName2NoExtendNet(exe(intCnt)).ToLower
+                    strExtendWork = pGetFileName2ExtendNameNet(exe(intCnt)).ToLower
 
                     ' もし拡張⼦があったら、拡張⼦部だけを別の変数に⼊れる
                     ' もし拡張⼦がなかったら、空の⽂字列を別の変数に⼊れる
@@ -1360,7 +1362,7 @@ ErrDsp:
 
                     bolOK = False
                     '拡張子を取得する
-                    strExtendWork = fi.Extension.ToLower
+                    strExtendWork = pGetFileName2ExtendNameNet(fi.Name).ToLower
 
                     If intMaxBuf = -1 Then
                         bolOK = True
@@ -1384,7 +1386,7 @@ ErrDsp:
             Next ' StrFolderWork
         End If
 
-        If dblCnt > 0 Then
+        If dblCnt >= 0 Then
             rRetCode = eRetCode.ok
         End If
 
@@ -1451,11 +1453,12 @@ ErrDsp:
 
         Try
             For intCnt = 0 To buf.Length - 1
+                ' An extension in buf is searched as "*." & extension.
                 If bolSubFolder = False Then
 
-                    strWork = Directory.GetFiles(strPath, buf(intCnt), System.IO.SearchOption.TopDirectoryOnly)
+                    strWork = Directory.GetFiles(strPath, If(bolExtend, "*." & buf(intCnt), buf(intCnt)), System.IO.SearchOption.TopDirectoryOnly)
                 Else
-                    strWork = Directory.GetFiles(strPath, buf(intCnt), System.IO.SearchOption.TopDirectoryOnly)
+                    strWork = Directory.GetFiles(strPath, If(bolExtend, "*." & buf(intCnt), buf(intCnt)), System.IO.SearchOption.TopDirectoryOnly)
                 End If
                 If strWork.Length = 0 Then
                     Continue For
@@ -1839,6 +1842,8 @@ ErrDsp:
                 pinfWorkF = pGetFileInfo(FullName, bolWaitMode, True)
                 If pinfWorkF.retCode = eRetCode.ok Then
                     bolHit = True
+                Else
+                    bolHit = False
                 End If
                 If bolHit = True And bolChkWhere = True Then
                     bolGetDay = System.DateTime.Compare(pinfWorkF.DateWrite.Date, datWhereDate.Date) > 0
@@ -2034,6 +2039,9 @@ ErrDsp:
         ' The API creates the file and the section when they are absent. The folder itself was
         ' created by pGetIniFileNameFull.
         pRetVal = WritePrivateProfileString(strSectionName, strKeyName, strData, miniFileName)
+        If pRetVal = 0 Then
+            Return eRetCode.failed
+        End If
 
         Return eRetCode.ok
     End Function
@@ -2405,10 +2413,13 @@ ErrDsp:
         Catch ex As Exception
             msg = ex.Message
 
+        Finally
+            objWriter.Dispose()
         End Try
         If msg <> "" Then
             msg = "保存に失敗しました." & vbCrLf & msg
             MsgBox(msg, MsgBoxStyle.Critical, "確認")
+            Return eRetCode.failed
         End If
 
         Return eRetCode.ok

@@ -67,7 +67,7 @@ Module basFileForm
         End If
 
         ' [ファイルの種類]ではじめに選択されるものを指定する
-        objFileDlg.FilterIndex = 2
+        objFileDlg.FilterIndex = 1
 
         ' デフォルトメッセージ文字列
         objFileDlg.Title = "ファイルを選択してください"
@@ -86,6 +86,7 @@ Module basFileForm
         If objFileDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
             pOpenFileDialog = objFileDlg.FileName
         End If
+        objFileDlg.Dispose()
     End Function
 
 
