@@ -116,6 +116,7 @@ Public Class frmCalendarMin
             strMessage = strMessage & vbNewLine & "のエラーがありました."
             MessageBox.Show(Me, strMessage, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
+            If objOLEDbReader IsNot Nothing Then objOLEDbReader.Close()
             objOLEDbComm.Dispose()
         End Try
         If bolConnect Then
