@@ -1119,19 +1119,19 @@ Module basComm
     Public Function pChkNum2FromTo(ByVal objIn As Object, ByVal dblFrom As Double, ByVal dblTo As Double) As Boolean
 
         pChkNum2FromTo = False
-        Dim objWork As Double = 0
+        Dim dblWork As Double = 0
 
         If Not pIsNumeric(objIn) Then
             Exit Function
         End If
-        objWork = pIn2Numeric(objIn)
+        dblWork = pIn2Numeric(objIn)
 
         If dblFrom > dblTo Then
             ' The Doubles are written back through the ByRef Object parameters, so reversed bounds
             ' are swapped before the test.
             pSwapA2B(dblFrom, dblTo)
         End If
-        Select Case objWork
+        Select Case dblWork
             ' Both ends of the range are inclusive.
             Case (CDbl(dblFrom)) To (CDbl(dblTo))
                 pChkNum2FromTo = True
@@ -1394,16 +1394,16 @@ Module basComm
     '---------------------------------------------------------------------------
     Public Function pInDateNum2DateString(ByVal strDateNum As String) As String
 
-        Dim strDate As Date = Nothing
+        Dim datDate As Date = Nothing
         Dim retVal As eRetCode = eRetCode.failed
 
         pInDateNum2DateString = ""
-        retVal = pInDateNum2Date(strDateNum, strDate)
+        retVal = pInDateNum2Date(strDateNum, datDate)
         If retVal = eRetCode.failed Then
             Exit Function
         End If
 
-        Return Format(strDate, "yyyy/MM/dd")
+        Return Format(datDate, "yyyy/MM/dd")
 
     End Function
 
@@ -1606,7 +1606,7 @@ out:
         pChkString2NumFromTo = eRetCode.ok
         ' Rounded half to even before the range check. "23.4" becomes 23 and passes pChkHour;
         ' "23.5" becomes 24 and fails. Numbers outside the Integer range fail the range check.
-        Dim intWork As Double = Math.Round(pIn2Number(strIn))
+        Dim dblWork As Double = Math.Round(pIn2Number(strIn))
 
         ' Unparseable text has already become 0 above, so this check is what rejects it. An empty
         ' string fails here too.
@@ -1615,12 +1615,12 @@ out:
             Exit Function
         End If
 
-        If intWork > intTo Then
+        If dblWork > intTo Then
             pChkString2NumFromTo = eRetCode.failed
             Exit Function
         End If
 
-        If intWork < intFrom Then
+        If dblWork < intFrom Then
             pChkString2NumFromTo = eRetCode.failed
             Exit Function
         End If
@@ -2692,16 +2692,16 @@ out:
         Next
 
         'JIS以外だと仮定し、それぞれの文字コードの可能性を数える
-        Dim sevensjis As Integer = 0 'SHIFT_JIS静定
-        Dim sevenjis As Integer = 0  'EUC-JP完成
-        Dim sevenEncode As Integer = 0 'UTF-8完成
+        Dim intSjis As Integer = 0 'SHIFT_JIS静定
+        Dim intEuc As Integer = 0  'EUC-JP完成
+        Dim intUtf8 As Integer = 0 'UTF-8完成
 
         'Shift_JISの調査
         For i = 0 To len - 2 Step 1
             c = bytes(i)
             c1 = bytes(i + 1)
             If ((c >= &H81 AndAlso c <= &H9F) OrElse (c >= &HE0 AndAlso c <= &HFC)) AndAlso ((c1 >= &H40 AndAlso c1 <= &H7E) OrElse (c1 >= &H80 AndAlso c1 <= &HFC)) Then
-                sevensjis = sevensjis + 2
+                intSjis = intSjis + 2
                 ' Moving i past the trail byte stops one byte from counting as both lead and
                 ' trail. The EUC-JP and UTF-8 scans below skip the same way.
                 i = i + 1
@@ -2715,7 +2715,7 @@ out:
             If ((c >= &HA1 AndAlso c <= &HFE) AndAlso (c1 >= &HA1 AndAlso c1 <= &HFE)) OrElse (c = &H8E AndAlso (c1 >= &HA1 AndAlso c1 <= &HDF)) Then
                 ' 半角カタカナ（2バイト）
 
-                sevenjis = sevenjis + 2
+                intEuc = intEuc + 2
                 i = i + 1
 
             ElseIf (i < len - 2) Then
@@ -2723,7 +2723,7 @@ out:
                 If c = &H8F AndAlso (c1 >= &HA1 AndAlso c1 <= &HFE) AndAlso (c2 >= &HA1 AndAlso c2 <= &HFE) Then
                     '3バイト
 
-                    sevenjis = sevenjis + 3
+                    intEuc = intEuc + 3
                     i = i + 2
 
                 End If
@@ -2737,7 +2737,7 @@ out:
             If (c >= &HC0 AndAlso c <= &HDF) AndAlso (c1 >= &H80 AndAlso c1 <= &HBF) Then
                 '2バイト
 
-                sevenEncode = sevenEncode + 2
+                intUtf8 = intUtf8 + 2
                 i = i + 1
 
             ElseIf (i < len - 2) Then
@@ -2745,25 +2745,25 @@ out:
                 If (c >= &HE0 AndAlso c <= &HEF) AndAlso (c1 >= &H80 AndAlso c1 <= &HBF) AndAlso (c2 >= &H80 AndAlso c2 <= &HBF) Then
                     '3バイト
 
-                    sevenEncode = sevenEncode + 3
+                    intUtf8 = intUtf8 + 3
                     i = i + 2
 
                 End If
             End If
         Next
 
-        System.Diagnostics.Debug.WriteLine(String.Format("sjis = {0}, euc = {1}, utf8 = {2}", sevensjis, sevenjis, sevenEncode))
+        System.Diagnostics.Debug.WriteLine(String.Format("sjis = {0}, euc = {1}, utf8 = {2}", intSjis, intEuc, intUtf8))
 
         'シフトJIS,EUC-JP,UTFの中で、一番多いものを返す.
-        If sevenjis > sevensjis AndAlso sevenjis > sevenEncode Then
+        If intEuc > intSjis AndAlso intEuc > intUtf8 Then
             'EUC-JP
             Return System.Text.Encoding.GetEncoding(51932)
 
-        ElseIf sevensjis > sevenjis AndAlso sevensjis > sevenEncode Then
+        ElseIf intSjis > intEuc AndAlso intSjis > intUtf8 Then
             'Shift-JIS
             Return System.Text.Encoding.GetEncoding(932)
 
-        ElseIf sevenEncode > sevenjis AndAlso sevenEncode > sevensjis Then
+        ElseIf intUtf8 > intEuc AndAlso intUtf8 > intSjis Then
             'UTF-8
             Return System.Text.Encoding.UTF8
 
@@ -3070,19 +3070,19 @@ out:
             Dim rcvMsg As Byte() = udp.Receive(remoteEP)
             ' Bytes 40 to 43 form a big-endian 32-bit count of seconds. The powers of 2 are
             ' Double, so the products do not overflow in Byte arithmetic.
-            Dim milliSeconds As Long = (rcvMsg(40) * (2 ^ 24) + rcvMsg(41) * (2 ^ 16) + rcvMsg(42) * (2 ^ 8) + rcvMsg(43))
+            Dim seconds As Long = (rcvMsg(40) * (2 ^ 24) + rcvMsg(41) * (2 ^ 16) + rcvMsg(42) * (2 ^ 8) + rcvMsg(43))
             ' The count is split into days, hours, minutes and seconds: 90061 gives 1, 1, 1 and 1.
-            Dim days As Long = milliSeconds \ 86400
-            milliSeconds = milliSeconds Mod 86400
-            Dim hours As Long = milliSeconds \ 3600
-            milliSeconds = milliSeconds Mod 3600
-            Dim minutes As Long = milliSeconds \ 60
-            milliSeconds = milliSeconds Mod 60
+            Dim days As Long = seconds \ 86400
+            seconds = seconds Mod 86400
+            Dim hours As Long = seconds \ 3600
+            seconds = seconds Mod 3600
+            Dim minutes As Long = seconds \ 60
+            seconds = seconds Mod 60
 
             utcTime = utcTime.AddDays(days)
             utcTime = utcTime.AddHours(hours)
             utcTime = utcTime.AddMinutes(minutes)
-            utcTime = utcTime.AddSeconds(milliSeconds)
+            utcTime = utcTime.AddSeconds(seconds)
             utcTime = utcTime.AddHours(9)
 
         Catch ex As Exception
