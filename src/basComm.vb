@@ -444,7 +444,7 @@ Module basComm
             Next intLoop
         End If
 
-        Return strRet.ToString()
+        Return strRet
 
     End Function
 
@@ -1092,8 +1092,7 @@ Module basComm
             Try
                 ' The result reads as year * 10000 + month * 100 + day, a number that sorts in
                 ' date order.
-                Dim dblWork As Double = pIn2Numeric(Format(dayWork, "yyyyMMdd").ToString())
-                pIn2YmdNum = dblWork
+                pIn2YmdNum = pIn2Numeric(Format(dayWork, "yyyyMMdd"))
             Catch ex As Exception
                 pIn2YmdNum = 0
             End Try
@@ -1110,9 +1109,9 @@ Module basComm
         Dim objWork As Object = Nothing
         ' Swaps through ByRef Object. Value-type variables passed in are copied back after the
         ' call.
-        objWork = CType(a, Object)
-        a = CType(b, Object)
-        b = CType(objWork, Object)
+        objWork = a
+        a = b
+        b = objWork
 
     End Sub
 
@@ -1133,7 +1132,7 @@ Module basComm
         End If
         Select Case dblWork
             ' Both ends of the range are inclusive.
-            Case (CDbl(dblFrom)) To (CDbl(dblTo))
+            Case dblFrom To dblTo
                 pChkNum2FromTo = True
             Case Else
 
@@ -1326,7 +1325,7 @@ Module basComm
                 If IsNull(strDateNum) Then
                     Exit Try
                 End If
-                If Trim(CStr(strDateNum)) = "" Then
+                If Trim(strDateNum) = "" Then
                     Exit Try
                 End If
                 ' 8 digits are kept as they are. Lengths 1, 2 and above 8 are also returned
@@ -1691,8 +1690,7 @@ out:
         ' the same pattern.
         Dim reg As New Regex("[０-９Ａ-Ｚａ-ｚ：，－　]+")
         '半角文字に変換する
-        Dim s2 As String = reg.Replace(s, AddressOf strReplacer)
-        Return s2
+        Return reg.Replace(s, AddressOf strReplacer)
 
     End Function
 
@@ -1711,7 +1709,7 @@ out:
 
     Public Function pGetComputerName() As String
 
-        Return System.Environment.MachineName.ToString()
+        Return System.Environment.MachineName
 
     End Function
 
@@ -1782,10 +1780,9 @@ out:
             Dim ts As TimeSpan = TimeSpan.FromSeconds(CDbl((dc.NextValue().ToString())))
             dc.Dispose()
             '起動時間をreportに代入
-            Dim title As String = Format(ts.Days, "00") & "-" & Format(ts.Hours, "00") & ":" & Format(ts.Minutes, "00")
+            report = Format(ts.Days, "00") & "-" & Format(ts.Hours, "00") & ":" & Format(ts.Minutes, "00")
             ' Days, hours and minutes, two digits each: 93784 seconds gives "01-02:03". Failures
             ' return an empty string.
-            report = title
             '"00-12:21"に見立てている
         Catch ex As Exception
         End Try
@@ -2833,8 +2830,7 @@ out:
         ' unchanged.
         enc = Encoding.GetEncoding(strEnc)
         Try
-            Dim tmp As String = Convert.ToBase64String(enc.GetBytes(strIn))
-            Return (tmp)
+            Return Convert.ToBase64String(enc.GetBytes(strIn))
         Catch ex As Exception
             Return (strIn)
         End Try
@@ -2852,8 +2848,7 @@ out:
         ' Invalid Base64 returns strIn itself, so a failure looks the same as decoded text.
         enc = Encoding.GetEncoding(strEnc)
         Try
-            Dim tmp As String = enc.GetString(Convert.FromBase64String(strIn))
-            Return (tmp)
+            Return enc.GetString(Convert.FromBase64String(strIn))
         Catch ex As Exception
             Return (strIn)
         End Try
@@ -2878,8 +2873,7 @@ out:
             strIn = strIn.Replace(vbCrLf, strSpace)
             ' Every whitespace run, tabs and repeated spaces included, collapses to one space; the
             ' ends are not trimmed. "a" & vbCrLf & "b" gives "a b".
-            Dim r = Regex.Replace(strIn, pattern, strSpace)
-            pReplaseCRLFtoSpace = r
+            pReplaseCRLFtoSpace = Regex.Replace(strIn, pattern, strSpace)
         Catch ex As Exception
 
         End Try
@@ -3019,8 +3013,7 @@ out:
         Try
             ' Milliseconds \ 10 drops the last digit: 456 ms shows as 45, and 999 ms as 99. Days are
             ' not shown, only hours 0-23.
-            Dim str As String = String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tp.Hours, tp.Minutes, tp.Seconds, tp.Milliseconds \ 10)
-            Return str
+            Return String.Format("{0:00}:{1:00}:{2:00}.{3:00}", tp.Hours, tp.Minutes, tp.Seconds, tp.Milliseconds \ 10)
         Catch ex As Exception
             Return ""
         End Try
@@ -3099,8 +3092,7 @@ out:
 
         Dim reg As New Regex("[０-９Ａ-Ｚａ-ｚ：，－　]+")
         '半角文字に変換する
-        Dim s2 As String = reg.Replace(s, AddressOf myReplacer)
-        Return s2
+        Return reg.Replace(s, AddressOf myReplacer)
 
     End Function
 
@@ -3213,8 +3205,7 @@ out:
 
         pPowerBatteryFullLifetime = 0
         Try
-            Dim objIntBatteryTime As Integer = System.Windows.Forms.SystemInformation.PowerStatus.BatteryFullLifetime
-            pPowerBatteryFullLifetime = objIntBatteryTime
+            pPowerBatteryFullLifetime = System.Windows.Forms.SystemInformation.PowerStatus.BatteryFullLifetime
         Catch ex As Exception
         End Try
     End Function

@@ -19,7 +19,7 @@ Module basCommNet4
     Public Function pURLDecode(ByVal strIn As String) As String
 
         ' Kept as the result if decoding throws.
-        pURLDecode = CStr(strIn)
+        pURLDecode = strIn
 
         Try
             pURLDecode = System.Net.WebUtility.UrlDecode(strIn)
