@@ -586,9 +586,7 @@ Module basFile
         Return rPath
     End Function
     Public Function pGetPath2SendTo() As String
-        Dim ret As String = Environment.GetFolderPath(Environment.SpecialFolder.SendTo)
-
-        Return ret
+        Return Environment.GetFolderPath(Environment.SpecialFolder.SendTo)
     End Function
     Public Function pGetPath2InternetCache() As String
         Return Environment.GetFolderPath(Environment.SpecialFolder.InternetCache)
@@ -881,9 +879,9 @@ ErrDsp:
     Public Function pGetFileInfo(strFile As String, Optional bolWait As Boolean = False, Optional bolFileVer As Boolean = True) As pinfFile
         Dim rInfF As pinfFile
         Dim strExtend As String = UCase(pGetFileName2ExtendName(strFile))
-        Dim sgpstr As String = ""
+        Dim strBelowRoot As String = ""
         Dim strDrive As String = ""
-        Dim strFileFull As String = ""
+        Dim strRoot As String = ""
         Dim strNM As String = ""
         Dim pos As Integer = 0
 
@@ -919,13 +917,13 @@ ErrDsp:
                 ' FolderTop is the root plus the first folder: "C:\Data\Sub\a.txt" gives "C:\Data"
                 ' and "C:\a.txt" gives "C:\". For "\\server\share\a.txt" the rest starts with a
                 ' backslash, so FolderTop is "\\server\share".
-                strFileFull = System.IO.Path.GetPathRoot(rInfF.FullName)
-                sgpstr = rInfF.FullName.Replace(strFileFull, "")
-                pos = sgpstr.IndexOf("\")
+                strRoot = System.IO.Path.GetPathRoot(rInfF.FullName)
+                strBelowRoot = rInfF.FullName.Replace(strRoot, "")
+                pos = strBelowRoot.IndexOf("\")
                 If pos = -1 Then
-                    rInfF.FolderTop = strFileFull
+                    rInfF.FolderTop = strRoot
                 Else
-                    rInfF.FolderTop = strFileFull & sgpstr.Substring(0, pos)
+                    rInfF.FolderTop = strRoot & strBelowRoot.Substring(0, pos)
                 End If
 
                 rInfF.retCode = eRetCode.ok
@@ -1014,7 +1012,7 @@ ErrDsp:
         Dim i2 As Integer = 0
         Dim i3 As Integer = 0
         Dim buf() As String = Nothing
-        Dim exe() As String = Nothing
+        Dim strExtends() As String = Nothing
         Dim dirFiles() As String = Nothing
         Dim n As Integer
         ' strExtend is a comma-separated list without dots, e.g. "txt,csv" gives the patterns
@@ -1026,10 +1024,10 @@ ErrDsp:
             If Mid(strExtend, LenB(strExtend), 1) = "," Then
                 strExtend = Mid(strExtend, 1, LenB(strExtend) - 1)
             End If
-            exe = Split(strExtend, ",")
-            ReDim buf(UBound(exe))
-            For i1 = 0 To UBound(exe)
-                buf(i1) = "*." + exe(i1)
+            strExtends = Split(strExtend, ",")
+            ReDim buf(UBound(strExtends))
+            For i1 = 0 To UBound(strExtends)
+                buf(i1) = "*." + strExtends(i1)
             Next
         End If
         For i1 = 0 To UBound(buf)
@@ -1078,8 +1076,8 @@ ErrDsp:
 
 
         Dim buf() As String = Nothing
-        Dim exe() As String = Nothing
-        Dim lowrStr() As String = Nothing
+        Dim strExtends() As String = Nothing
+        Dim strSubFolders() As String = Nothing
         Dim dirFiles() As String = Nothing
         If strExtend = "" Then
             ReDim buf(0)
@@ -1088,10 +1086,10 @@ ErrDsp:
             If Mid(strExtend, LenB(strExtend), 1) = "," Then
                 strExtend = Mid(strExtend, 1, LenB(strExtend) - 1)
             End If
-            exe = Split(strExtend, ",")
-            ReDim buf(UBound(exe))
-            For i1 = 0 To UBound(exe)
-                buf(i1) = "*." + exe(i1)
+            strExtends = Split(strExtend, ",")
+            ReDim buf(UBound(strExtends))
+            For i1 = 0 To UBound(strExtends)
+                buf(i1) = "*." + strExtends(i1)
             Next
         End If
         For i1 = 0 To UBound(buf)
@@ -1102,16 +1100,16 @@ ErrDsp:
                 ' Only subfolders directly under strPath whose names match the pattern are
                 ' searched, and files lying in strPath itself are not listed here. With the
                 ' default "*.*" every subfolder matches.
-                lowrStr = Directory.GetDirectories(strPath, buf(i1), System.IO.SearchOption.TopDirectoryOnly)
-                If lowrStr.Length = 0 Then
+                strSubFolders = Directory.GetDirectories(strPath, buf(i1), System.IO.SearchOption.TopDirectoryOnly)
+                If strSubFolders.Length = 0 Then
                     Continue For
                 End If
-                For i2 = 0 To lowrStr.Length - 1
+                For i2 = 0 To strSubFolders.Length - 1
 
                     If bolSubFolder = True Then
-                        dirFiles = Directory.GetFiles(lowrStr(i2), buf(i1), System.IO.SearchOption.AllDirectories)
+                        dirFiles = Directory.GetFiles(strSubFolders(i2), buf(i1), System.IO.SearchOption.AllDirectories)
                     Else
-                        dirFiles = Directory.GetFiles(lowrStr(i2), buf(i1), System.IO.SearchOption.TopDirectoryOnly)
+                        dirFiles = Directory.GetFiles(strSubFolders(i2), buf(i1), System.IO.SearchOption.TopDirectoryOnly)
                     End If
                     If dirFiles.Length = 0 Then
                         Continue For
@@ -1163,8 +1161,8 @@ ErrDsp:
 
 
         Dim buf() As String = Nothing
-        Dim exe() As String = Nothing
-        Dim lowrStr() As String = Nothing
+        Dim strExtends() As String = Nothing
+        Dim strSubFolders() As String = Nothing
         Dim dirFiles() As String = Nothing
         If strExtend = "" Then
             ReDim buf(0)
@@ -1173,10 +1171,10 @@ ErrDsp:
             If Mid(strExtend, LenB(strExtend), 1) = "," Then
                 strExtend = Mid(strExtend, 1, LenB(strExtend) - 1)
             End If
-            exe = Split(strExtend, ",")
-            ReDim buf(UBound(exe))
-            For i1 = 0 To UBound(exe)
-                buf(i1) = "*." + exe(i1)
+            strExtends = Split(strExtend, ",")
+            ReDim buf(UBound(strExtends))
+            For i1 = 0 To UBound(strExtends)
+                buf(i1) = "*." + strExtends(i1)
             Next
         End If
         For i1 = 0 To UBound(buf)
@@ -1197,15 +1195,15 @@ ErrDsp:
                 End If
 
                 ' サブのルートに有るファイル
-                lowrStr = Directory.GetDirectories(strPath, buf(i1), System.IO.SearchOption.TopDirectoryOnly)
-                If lowrStr.Length = 0 Then
+                strSubFolders = Directory.GetDirectories(strPath, buf(i1), System.IO.SearchOption.TopDirectoryOnly)
+                If strSubFolders.Length = 0 Then
                 Else
-                    For i2 = 0 To lowrStr.Length - 1
+                    For i2 = 0 To strSubFolders.Length - 1
 
                         If bolSubFolder = True Then
-                            dirFiles = Directory.GetFiles(lowrStr(i2), buf(i1), System.IO.SearchOption.AllDirectories)
+                            dirFiles = Directory.GetFiles(strSubFolders(i2), buf(i1), System.IO.SearchOption.AllDirectories)
                         Else
-                            dirFiles = Directory.GetFiles(lowrStr(i2), buf(i1), System.IO.SearchOption.TopDirectoryOnly)
+                            dirFiles = Directory.GetFiles(strSubFolders(i2), buf(i1), System.IO.SearchOption.TopDirectoryOnly)
                         End If
                         If dirFiles.Length = 0 Then
                             Continue For
@@ -1241,7 +1239,7 @@ ErrDsp:
         Dim i2 As Integer = 0
         Dim i3 As Integer = 0
         Dim buf() As String = Nothing
-        Dim exe() As String = Nothing
+        Dim strExtends() As String = Nothing
         If strExtend = "" Then
             ReDim buf(0)
             buf(0) = "*.*"
@@ -1249,10 +1247,10 @@ ErrDsp:
             If Mid(strExtend, LenB(strExtend), 1) = "," Then
                 strExtend = Mid(strExtend, 1, LenB(strExtend) - 1)
             End If
-            exe = Split(strExtend, ",")
-            ReDim buf(UBound(exe))
-            For i1 = 0 To UBound(exe)
-                buf(i1) = "*." + exe(i1)
+            strExtends = Split(strExtend, ",")
+            ReDim buf(UBound(strExtends))
+            For i1 = 0 To UBound(strExtends)
+                buf(i1) = "*." + strExtends(i1)
             Next
         End If
         rfileFull = New String() {}
@@ -1290,7 +1288,7 @@ ErrDsp:
 
         Dim buf() As String = Nothing
         Dim intMaxBuf As Integer = -1
-        Dim exe() As String = Nothing
+        Dim strFiles() As String = Nothing
         Dim intCnt As Integer = 0
         Dim intCnt2 As Integer = 0
         Dim dblCnt As Double = -1
@@ -1320,15 +1318,15 @@ ErrDsp:
         ' starts at -1.
         ReDim rfileFull(0)
         ' トップフォルダパスから、配下のファイル一覧を取得する
-        exe = Directory.GetFiles(strPath, "*", System.IO.SearchOption.TopDirectoryOnly)
+        strFiles = Directory.GetFiles(strPath, "*", System.IO.SearchOption.TopDirectoryOnly)
         Try
-            For intCnt = 0 To exe.Length - 1
+            For intCnt = 0 To strFiles.Length - 1
                 If intMaxBuf = -1 Then
                     bolOK = True
                 Else
                     bolOK = False
                     '拡張子を取得する
-                    strExtendWork = pGetFileName2ExtendNameNet(exe(intCnt)).ToLower
+                    strExtendWork = pGetFileName2ExtendNameNet(strFiles(intCnt)).ToLower
 
                     ' もし拡張⼦があったら、拡張⼦部だけを別の変数に⼊れる
                     ' もし拡張⼦がなかったら、空の⽂字列を別の変数に⼊れる
@@ -1342,7 +1340,7 @@ ErrDsp:
                 If bolOK = True Then
                     dblCnt += 1
                     ReDim Preserve rfileFull(dblCnt)
-                    rfileFull(dblCnt) = exe(intCnt)
+                    rfileFull(dblCnt) = strFiles(intCnt)
                 End If
             Next
         Catch ex As Exception
@@ -1404,7 +1402,7 @@ ErrDsp:
         Dim intMaxBuf As Integer = 0
 
         Dim buf() As String = Nothing
-        Dim exe() As String = Nothing
+        Dim strExtends() As String = Nothing
         Dim etor As IEnumerable(Of String) = Nothing
         Dim strWork() As String = Nothing
 
@@ -1432,10 +1430,10 @@ ErrDsp:
             If Mid(strExtend, LenB(strExtend), 1) = "," Then
                 strExtend = Mid(strExtend, 1, LenB(strExtend) - 1)
             End If
-            exe = Split(strExtend, ",")
-            ReDim buf(UBound(exe))
-            For intCnt = 0 To UBound(exe)
-                buf(intCnt) = exe(intCnt).ToLower
+            strExtends = Split(strExtend, ",")
+            ReDim buf(UBound(strExtends))
+            For intCnt = 0 To UBound(strExtends)
+                buf(intCnt) = strExtends(intCnt).ToLower
             Next
         End If
         ' lblMessage is late-bound: any object with visible and text members works, and a missing
@@ -1628,9 +1626,9 @@ ErrDsp:
         End If
         Try
 
-            Dim ArrayList As String() = Directory.GetFiles(strPath)
-            For i = 0 To UBound(ArrayList)
-                FullName = ArrayList(i).ToString
+            Dim strFiles As String() = Directory.GetFiles(strPath)
+            For i = 0 To UBound(strFiles)
+                FullName = strFiles(i)
                 ' pGetFileInfo also reads version data for every file. With bolWaitMode it sleeps
                 ' 20 ms per file.
                 pinfWorkF = pGetFileInfo(FullName, bolWaitMode, True)
@@ -1689,7 +1687,7 @@ ErrDsp:
                     Else
                         Dim dirFiles As String() = Directory.GetFiles(DirName)
                         For i = 0 To UBound(dirFiles)
-                            FullName = dirFiles(i).ToString
+                            FullName = dirFiles(i)
                             pinfWorkF = pGetFileInfo(FullName, bolWaitMode, True)
                             If pinfWorkF.retCode = eRetCode.ok Then
                                 bolHit = False
@@ -1836,9 +1834,9 @@ ErrDsp:
 
             ' strMatchFile is a GetFiles wildcard such as "*.log" or "data??.csv", applied at
             ' every level.
-            Dim ArrayList As String() = Directory.GetFiles(strPath, strMatchFile)
-            For i = 0 To UBound(ArrayList)
-                FullName = ArrayList(i).ToString
+            Dim strFiles As String() = Directory.GetFiles(strPath, strMatchFile)
+            For i = 0 To UBound(strFiles)
+                FullName = strFiles(i)
                 pinfWorkF = pGetFileInfo(FullName, bolWaitMode, True)
                 If pinfWorkF.retCode = eRetCode.ok Then
                     bolHit = True
@@ -1874,7 +1872,7 @@ ErrDsp:
                     Else
                         Dim dirFiles As String() = Directory.GetFiles(DirName, strMatchFile)
                         For i = 0 To UBound(dirFiles)
-                            FullName = dirFiles(i).ToString
+                            FullName = dirFiles(i)
                             pinfWorkF = pGetFileInfo(FullName, bolWaitMode, True)
                             If pinfWorkF.retCode = eRetCode.ok Then
                                 bolHit = True
