@@ -58,10 +58,10 @@ Module basCalendar
     Public Function pMDBConnect(Optional ByRef rMsg As String = "") As eRetCode
         Dim lngRet As eRetCode = eRetCode.failed
         Dim strFilePathME As String = ""
-        Dim strFilePathNorton As String = ""
+        Dim strFilePathAppDB As String = ""
         Dim strFilePathDBData As String = ""
         strFilePathME = pGetAppPath()
-        strFilePathNorton = pAdd_PathFileNet(strFilePathME, mFILE_MDB)
+        strFilePathAppDB = pAdd_PathFileNet(strFilePathME, mFILE_MDB)
 
         strFilePathDBData = pGetPathSetting()
 
@@ -74,13 +74,13 @@ Module basCalendar
             rMsg = "指定のファイルが存在していません."
             rMsg = rMsg & vbCrLf & "管理者に連絡してください."
 
-            pRetVal = pChk_File(strFilePathNorton)
+            pRetVal = pChk_File(strFilePathAppDB)
             If pRetVal = eRetCode.failed Then
             Else
                 ' The target folder is created before the move, and the file is checked again
                 ' afterwards; the connection is opened only if the file is there.
                 Call pCreateFolder(strFilePathDBData)
-                Call pFileMove(strFilePathNorton, strFilePathDB)
+                Call pFileMove(strFilePathAppDB, strFilePathDB)
 
                 pRetVal = pChk_File(strFilePathDB)
                 If pRetVal = eRetCode.failed Then
@@ -129,11 +129,11 @@ Module basCalendar
 
         Dim strFilePathName As String = ""
         Dim strText As String = ""
-        Dim strCol As Integer = 0
+        Dim intCol As Integer = 0
         Dim strLeft As String = ""
         Dim strRight As String = ""
         Dim bolValue As Boolean = False
-        Dim lngValue As Double = 0
+        Dim dblValue As Double = 0
         rMsg = ""
         If System.IO.Directory.Exists(strPath) = False Then
             Try
@@ -165,10 +165,10 @@ Module basCalendar
                             ' Case label ends in ":". "SMTP_ADDR:host:25" gives key "SMTP_ADDR:"
                             ' and value "host:25". Header lines with a colon match no Case and are
                             ' ignored.
-                            strCol = InStr(strText, ":")
-                            If strCol > 0 Then
-                                strLeft = Mid(strText, 1, strCol)
-                                strRight = Mid(strText, strCol + 1)
+                            intCol = InStr(strText, ":")
+                            If intCol > 0 Then
+                                strLeft = Mid(strText, 1, intCol)
+                                strRight = Mid(strText, intCol + 1)
                                 ' Only "TRUE", in any case, reads as True. "1" or "yes" reads as
                                 ' False.
                                 If UCase(strRight) = "TRUE" Then
@@ -176,7 +176,7 @@ Module basCalendar
                                 Else
                                     bolValue = False
                                 End If
-                                lngValue = pcNumeric(strRight)
+                                dblValue = pcNumeric(strRight)
                                 Select Case strLeft
                                     ' Each key must stay identical to the one the writer emits, or
                                     ' the setting silently stops loading.
@@ -203,7 +203,7 @@ Module basCalendar
                                     Case "SMTP_PORT:"
                                         ' CInt rounds half to even. A value beyond Int32 range
                                         ' throws, and the Catch turns that into a failed result.
-                                        infSys.intSMTPPort = CInt(lngValue)
+                                        infSys.intSMTPPort = CInt(dblValue)
 
 
                                     Case "SEND_MAIL_ADDR:"
