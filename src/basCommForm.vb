@@ -14,7 +14,7 @@ Module basCommForm
         Dim w As Integer
     End Structure
     Private mlngHandleToHookProc As Long
-    Private ConstmAssembly As System.Reflection.Assembly
+    Private mAssembly As System.Reflection.Assembly
     Private Const WM_SETREDRAW As Integer = &HB
     Private Delegate Function CBTHookProc(ByVal nCode As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
     ''' <summary>
@@ -1158,7 +1158,7 @@ pnl:
     ''' Runs a file with elevated rights. Returns False when the user cancels the prompt and True
     ''' otherwise.
     ''' </summary>
-    Public Function pExecuteElevated(ByVal strFileName As String, ByVal strArguments As String, ByVal strParentForm As System.Windows.Forms.Form, ByVal bolWaitExit As Boolean) As Boolean
+    Public Function pExecuteElevated(ByVal strFileName As String, ByVal strArguments As String, ByVal objParentForm As System.Windows.Forms.Form, ByVal bolWaitExit As Boolean) As Boolean
         '管理者で実行する
         Dim objProcess As System.Diagnostics.Process
         Dim objInfo As System.Diagnostics.ProcessStartInfo
@@ -1174,11 +1174,11 @@ pnl:
         objInfo.FileName = strFileName
         objInfo.Verb = "runas"  '重要
         objInfo.Arguments = strArguments
-        If strParentForm Is Nothing Then
+        If objParentForm Is Nothing Then
         Else
             '↓エラーダイアログの親ウィンドウを指定する場合
             objInfo.ErrorDialog = True
-            objInfo.ErrorDialogParentHandle = strParentForm.Handle
+            objInfo.ErrorDialogParentHandle = objParentForm.Handle
         End If
         Try
             ' When the user cancels the elevation prompt, Start raises Win32Exception. WaitForExit

@@ -107,8 +107,8 @@ Public Class frmTASK
             Me.mbolKeyReturn = False
             ' Enter moves to the next control and Shift+Enter to the previous one, wrapping
             ' around.
-            Dim int前へ移動 As Boolean = Not (e.Modifiers = Keys.Shift)
-            Me.SelectNextControl(Me.ActiveControl, int前へ移動, True, True, True)
+            Dim bol前へ移動 As Boolean = Not (e.Modifiers = Keys.Shift)
+            Me.SelectNextControl(Me.ActiveControl, bol前へ移動, True, True, True)
             'SelectNextControlの第一引数には、基準となるコントロールを指定します。
             'コントロールが現在フォーカスがあるコントロールか違うかは結果が異なります。
             e.Handled = True
