@@ -159,7 +159,7 @@ Module basWinAPI
         Const SWP_NOMOVE As Integer = &H2
 
         Dim lngXY As IntPtr = 0
-        Dim lngHWnd_BOTTOM As IntPtr = 1
+        Dim lngHWnd_BOTTOM As IntPtr = mHWND_BOTTOM
         Dim lngSWP_FLAGS As IntPtr = SWP_NOSIZE Or SWP_NOMOVE
 
         Try
@@ -191,7 +191,7 @@ Module basWinAPI
         Const SWP_NOMOVE As Integer = &H2
 
         Dim lngXY As IntPtr = 0
-        Dim lngHWnd_BOTTOM As IntPtr = 1
+        Dim lngHWnd_BOTTOM As IntPtr = mHWND_BOTTOM
         Dim lngSWP_FLAGS As IntPtr = SWP_NOSIZE Or SWP_NOMOVE
 
         Try
@@ -239,7 +239,7 @@ Module basWinAPI
         Const SWP_NOMOVE As Integer = &H2
         Dim lngRet As IntPtr = 0
         Dim lngXY As IntPtr = 0
-        Dim lngHWND_TOPMOST As IntPtr = -1
+        Dim lngHWND_TOPMOST As IntPtr = mHWND_TOPMOST
         Dim lngSWP_FLAGS As IntPtr = SWP_NOSIZE Or SWP_NOMOVE
 
         Try
@@ -259,7 +259,7 @@ Module basWinAPI
         Dim lngRet As IntPtr = 0
 
         Dim lngXY As IntPtr = 0
-        Dim lngHWND_TOP As IntPtr = 0
+        Dim lngHWND_TOP As IntPtr = mHWND_TOP
         Dim lngSWP_FLAGS As IntPtr = SWP_NOSIZE Or SWP_NOMOVE
 
 
