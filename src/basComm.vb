@@ -609,8 +609,8 @@ Module basComm
 
         Dim strRet As String = pIn2String(varIn, bolWide, strFormat)
         ' Tabs are deleted, not turned into spaces: "a" & vbTab & "b" gives "ab".
-        If InStr(strRet, Chr(9)) > 0 Then
-            strRet = Replace(strRet, Chr(9), "")
+        If InStr(strRet, vbTab) > 0 Then
+            strRet = Replace(strRet, vbTab, "")
         End If
 
         Return strRet

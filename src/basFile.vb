@@ -2019,7 +2019,7 @@ ErrDsp:
         ' The API writes a null after the value; everything from it on is padding and is cut off
         ' here.
         If strPBuffer <> "" Then
-            strPBuffer = Left(strPBuffer, InStr(strPBuffer, Chr(0)) - 1)
+            strPBuffer = Left(strPBuffer, InStr(strPBuffer, vbNullChar) - 1)
         End If
         Return strPBuffer
 
